@@ -76,6 +76,25 @@ public partial class uEye
         public string reserved;   //+++Reserved for future use, set to 0
     }
 
+    ///<summary>
+    ///Status report of the brightness control.
+    ///</summary>
+    public struct AUTO_BRIGHT_STATUS
+    {
+        public Int64 curValue;                  //+++Brightness the control measured last
+        public Int64 curState;                  //+++State of the control: running or finished
+        public Int64 curCtrlStatus;             //+++Which of shutter and gain the control is adjusting
+    }
+
+    ///<summary>
+    ///Status report of the white balance control.
+    ///</summary>
+    public struct AUTO_WB_STATUS
+    {
+        public Int64 curController;             //+++Which of the channel gains the control is adjusting
+        public Int64 curState;                  //+++State of the control: running or finished
+    }
+
     #region Event capture / GetCaptureErrorInfo / GetCaptureStatusInfo enumerations
 
     /// <summary>
@@ -344,11 +363,7 @@ public partial class uEye
         /// </summary>
         public UEYE_ETH_ADDR_IPV4 ipAutoCfgIpRangeBegin;      //!< Auto IP configuration first IP address     (only for uEye XS)
         public UEYE_ETH_ADDR_IPV4 ipAutoCfgIpRangeEnd;        //!< Auto IP configuration end     (only for uEye XS)
-        /// <summary>
-        /// This is a string marked ByValArray rather than ByValTStr, so it takes a different
-        /// marshalling path from every other fixed text field in these structures.
-        /// </summary>
-        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 20)]
+        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 20)]
         public string abyUserSpace;       //!< User space    (only for uEye XS)
     }
 
