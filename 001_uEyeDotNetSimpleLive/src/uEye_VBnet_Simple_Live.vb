@@ -10,7 +10,7 @@ Public Class uEye_VBnet_Simple_Live
         m_CamCtrl = New CameraControl
        
         ' Set the handle of the picture box for display
-        m_CamCtrl.SetDisplayHandle(DisplayWindow.Handle.ToInt32)
+        m_CamCtrl.Initialize(DisplayWindow.Handle.ToInt32)
 
         ' Set Notifiy Message
         m_CamCtrl.EnableMessage(4098, Me.Handle.ToInt32)
