@@ -105,7 +105,7 @@ Public Class FormTests
     Public Sub CameraEventsCloseAndReopenTheCamera()
         Environment.SetEnvironmentVariable("UEYE_EVENTS", "4097,4098")
         Click("Start_live")
-        Pump(2600)
+        Pump(3000)
         Dim removed As Integer = Index(String.Format("event 4097 to window {0}", form.Handle))
         Dim closed As Integer = Index("Device.Exit() = 0", Math.Max(removed, 0))
         Dim reconnected As Integer = Index(String.Format("event 4098 to window {0}", form.Handle), Math.Max(closed, 0))

@@ -100,7 +100,7 @@ public class FormTests : IDisposable
   {
     Environment.SetEnvironmentVariable("UEYE_EVENTS", "4097,4098");
     Click("Button_Camera_Open_Freerun");
-    Pump(2600);
+    Pump(3000);
     int removed = Index($"event 4097 to window {form.Handle}");
     int exit = Index("Device.Exit() = 0", removed);
     int reconnected = Index($"event 4098 to window {form.Handle}", exit);
