@@ -26,15 +26,18 @@ class Program
         dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress.by2 = 168;
         dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress.by3 = 0;
         dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress.by4 = 7;
-        dev.infoDevHeartbeat.abyUserSpace = "line 2";
+        dev.infoDevHeartbeat.macDevice.abyOctet = new byte[] { 0x00, 0x1A, 0x2B, 0x00, 0xC8, 0xFF };
+        dev.infoDevHeartbeat.abyUserSpace = new byte[20];
+        dev.infoDevHeartbeat.abyUserSpace[0] = 2;
         dev = RoundTrip(dev);
         var ip = dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress;
-        Console.WriteLine("UEYE_ETH_DEVICE_INFO ({0} bytes): serial {1}, IP {2}.{3}.{4}.{5} (dwAddr 0x{6:X8}), user space \"{7}\"",
+        Console.WriteLine("UEYE_ETH_DEVICE_INFO ({0} bytes): serial {1}, IP {2}.{3}.{4}.{5} (dwAddr 0x{6:X8}), MAC {7}, user space {8}",
             Marshal.SizeOf(typeof(uEye.UEYE_ETH_DEVICE_INFO)), dev.infoDevHeartbeat.abySerialNumber,
-            ip.by1, ip.by2, ip.by3, ip.by4, ip.dwAddr, dev.infoDevHeartbeat.abyUserSpace);
+            ip.by1, ip.by2, ip.by3, ip.by4, ip.dwAddr,
+            BitConverter.ToString(dev.infoDevHeartbeat.macDevice.abyOctet), BitConverter.ToString(dev.infoDevHeartbeat.abyUserSpace, 0, 4));
 
         var list = new uEye.UEYE_CAMERA_LIST { dwCount = 2, uci = new uEye.UEYE_CAMERA_INFO[10] };
-        list.uci[0] = new uEye.UEYE_CAMERA_INFO { dwCameraID = 1, SerNo = "4002700001", Model = "colour 1280x1024" };
+        list.uci[0] = new uEye.UEYE_CAMERA_INFO { dwCameraID = 1, SerNo = "4002700001", Model = "colour 1280x960" };
         list.uci[1] = new uEye.UEYE_CAMERA_INFO { dwCameraID = 2, SerNo = "4002700002", Model = "mono 1280x1024" };
         list = RoundTrip(list);
         Console.WriteLine("UEYE_CAMERA_LIST ({0} bytes): {1} cameras", Marshal.SizeOf(typeof(uEye.UEYE_CAMERA_LIST)), list.dwCount);

@@ -239,12 +239,8 @@ public partial class uEye
     /// </summary>
     public struct UEYE_ETH_ADDR_MAC
     {
-        /// <summary>
-        /// ByValTStr with SizeConst 6 marshals the six octets through a string, so each octet
-        /// becomes a character and a zero octet can end the string early when reading back.
-        /// </summary>
-        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 6)]
-        public string abyOctet;
+        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 6)]
+        public byte[] abyOctet;
     }
 
     /// <summary>
@@ -363,8 +359,8 @@ public partial class uEye
         /// </summary>
         public UEYE_ETH_ADDR_IPV4 ipAutoCfgIpRangeBegin;      //!< Auto IP configuration first IP address     (only for uEye XS)
         public UEYE_ETH_ADDR_IPV4 ipAutoCfgIpRangeEnd;        //!< Auto IP configuration end     (only for uEye XS)
-        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 20)]
-        public string abyUserSpace;       //!< User space    (only for uEye XS)
+        [MarshalAs(UnmanagedType.ByValArray, SizeConst = 20)]
+        public byte[] abyUserSpace;       //!< User space    (only for uEye XS)
     }
 
 

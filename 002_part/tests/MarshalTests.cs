@@ -23,14 +23,17 @@ public class MarshalTests
     {
         var dev = new uEye.UEYE_ETH_DEVICE_INFO();
         dev.infoDevHeartbeat.abySerialNumber = "4002712345";
-        dev.infoDevHeartbeat.abyUserSpace = "user";
+        dev.infoDevHeartbeat.macDevice.abyOctet = new byte[] { 0x00, 0x1A, 0x2B, 0x00, 0xC8, 0xFF };
+        dev.infoDevHeartbeat.abyUserSpace = new byte[20];
+        dev.infoDevHeartbeat.abyUserSpace[19] = 0x80;
         dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress.dwAddr = 0x0700A8C0;
         dev.infoAdapter.bIsEnabledDHCP = true;
         dev.infoAdapter.wPacketFilter = 3;
         dev.infoDriver.dwMaxVerStarterFirmware = 0x0302000A;
         dev = RoundTrip(dev);
         Assert.Equal("4002712345", dev.infoDevHeartbeat.abySerialNumber);
-        Assert.Equal("user", dev.infoDevHeartbeat.abyUserSpace);
+        Assert.Equal(new byte[] { 0x00, 0x1A, 0x2B, 0x00, 0xC8, 0xFF }, dev.infoDevHeartbeat.macDevice.abyOctet);
+        Assert.Equal(0x80, dev.infoDevHeartbeat.abyUserSpace[19]);
         Assert.Equal(192, dev.infoDevHeartbeat.ipcfgCurrentIpCfg.ipAddress.by1);
         Assert.True(dev.infoAdapter.bIsEnabledDHCP);
         Assert.Equal(3, dev.infoAdapter.wPacketFilter);
