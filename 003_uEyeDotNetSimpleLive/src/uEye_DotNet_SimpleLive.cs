@@ -270,7 +270,7 @@ namespace uEye_DotNet_SimpleLive
 
     public void RenderImage()
     {
-        uEye.Display.DisplayImage.Set(m_s32MemId, m_s32DisplayHandle, 2);
+        uEye.Display.DisplayImage.Set(m_s32MemId, m_s32DisplayHandle, IDisplayImage.RenderMode.RenderFitToWindow);
     }
   }
 }

@@ -184,7 +184,7 @@ namespace uEyeDotNetUserLayer
             }
         }
 
-        internal int Set(int memId, int hWnd, int mode)
+        internal int Set(int memId, int hWnd, IDisplayImage.RenderMode mode)
         {
             Control window = Control.FromHandle(new IntPtr(hWnd));
             int ret = Error;
@@ -192,7 +192,7 @@ namespace uEyeDotNetUserLayer
             lock (memories)
             {
                 Bitmap image;
-                if (memories.TryGetValue(memId, out image) && window != null && mode == (int)IDisplayImage.RenderMode.RenderFitToWindow)
+                if (memories.TryGetValue(memId, out image) && window != null && mode == IDisplayImage.RenderMode.RenderFitToWindow)
                 {
                     size = window.ClientSize;
                     using (Graphics g = window.CreateGraphics())
@@ -239,7 +239,7 @@ namespace uEyeDotNetUserLayer
     {
         enum RenderMode { RenderFitToWindow = 2 }
 
-        int Set(int memId, int hWnd, int mode);
+        int Set(int memId, int hWnd, RenderMode mode);
     }
 
     public class Display : IDisplayImage
@@ -247,7 +247,7 @@ namespace uEyeDotNetUserLayer
         readonly CuEye camera;
         internal Display(CuEye camera) { this.camera = camera; }
         public IDisplayImage DisplayImage => this;
-        public int Set(int memId, int hWnd, int mode) => camera.Set(memId, hWnd, mode);
+        public int Set(int memId, int hWnd, IDisplayImage.RenderMode mode) => camera.Set(memId, hWnd, mode);
     }
 
     public class CuEyeUnsafe
