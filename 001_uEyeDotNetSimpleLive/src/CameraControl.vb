@@ -29,7 +29,7 @@ Public Class CameraControl
         '
         ' connect to camera
         '
-        Dim nRet As Integer = uEye.Device.Init(0, 0)
+        uEye.Device.Init(0, 0)
 
         ' RenderImage draws from m_s32MemId, so OpenCamera has to run before any rendering.
         Allocation()
@@ -41,7 +41,7 @@ Public Class CameraControl
         '
         ' start live capture
         '
-        Dim nRet As Integer = uEye.Acquisition.Capture(1)
+        uEye.Acquisition.Capture(1)
     End Sub
 
     Public Sub FreezeVideo()
@@ -49,7 +49,7 @@ Public Class CameraControl
         '
         ' Freeze live capture
         '
-        Dim nRet As Integer = uEye.Acquisition.Freeze(1)
+        uEye.Acquisition.Freeze(1)
 
     End Sub
 
@@ -58,7 +58,7 @@ Public Class CameraControl
         '
         ' stop live capture
         '
-        Dim nRet As Integer = uEye.Acquisition.Stop(1)
+        uEye.Acquisition.Stop(1)
 
     End Sub
 
@@ -67,7 +67,7 @@ Public Class CameraControl
         '
         ' disconnect from camera
         '
-        Dim nRet As Integer = uEye.Device.Exit()
+        uEye.Device.Exit()
 
     End Sub
 
@@ -76,7 +76,7 @@ Public Class CameraControl
         '
         ' enable frame event message
         '
-        Dim nRet As Integer = uEye.EnableMessage.Enable(Msg, hWnd)
+        uEye.EnableMessage.Enable(Msg, hWnd)
 
     End Sub
 
@@ -85,7 +85,7 @@ Public Class CameraControl
         '
         ' allocate image memory
         '
-        Dim nRet As Integer = uEye.Memory.AllocateDefault(m_s32MemId, True)
+        uEye.Memory.AllocateDefault(m_s32MemId, True)
 
     End Sub
 
@@ -97,7 +97,7 @@ Public Class CameraControl
         '
         ' render image into display
         '
-        Dim nRet As Integer = uEye.Display.DisplayImage.Set(m_s32MemId, m_s32DisplayHandle, IDisplayImage.RenderMode.RenderFitToWindow)
+        uEye.Display.DisplayImage.Set(m_s32MemId, m_s32DisplayHandle, IDisplayImage.RenderMode.RenderFitToWindow)
 
     End Sub
 
