@@ -26,7 +26,7 @@ public partial class uEye
         public string Model;    //!< Model name
         /// <summary>
         /// The meaning of this value is read against IS_CAMERA_AVAILABLE and IS_CAMERA_IN_USE, as
-        /// the original comment notes.
+        /// the comment on the field notes.
         /// </summary>
         public Int64 dwStatus;         //!< Used to retrieve the current camera status:
                                        //   \n - IS_CAMERA_AVAILABLE - Camera not open
