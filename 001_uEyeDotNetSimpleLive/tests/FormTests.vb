@@ -55,7 +55,7 @@ Public Class FormTests
 
     ReadOnly Property Frame As String
         Get
-            Return String.Format("Display.DisplayImage.Set(1, {0}, RenderFitToWindow, drawn {1}x{2}) = 0", Picture.Handle, Picture.ClientSize.Width, Picture.ClientSize.Height)
+            Return String.Format("Display.DisplayImage.Set(1, {0}, 2, drawn {1}x{2}) = 0", Picture.Handle, Picture.ClientSize.Width, Picture.ClientSize.Height)
         End Get
     End Property
 

@@ -47,7 +47,7 @@ public class FormTests : IDisposable
 
   Control Picture => form.Controls["DisplayWindow"];
 
-  string Frame => $"Display.DisplayImage.Set(1, {Picture.Handle}, RenderFitToWindow, drawn {Picture.ClientSize.Width}x{Picture.ClientSize.Height}) = 0";
+  string Frame => $"Display.DisplayImage.Set(1, {Picture.Handle}, 2, drawn {Picture.ClientSize.Width}x{Picture.ClientSize.Height}) = 0";
 
   [Fact]
   public void OpenEnablesEventsThenOpensTheCamera()

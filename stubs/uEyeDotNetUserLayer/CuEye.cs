@@ -200,7 +200,7 @@ namespace uEyeDotNetUserLayer
                     ret = Ok;
                 }
             }
-            return Trace(ret, "Display.DisplayImage.Set", memId, hWnd, mode, "drawn " + size.Width + "x" + size.Height);
+            return Trace(ret, "Display.DisplayImage.Set", memId, hWnd, (int)mode, "drawn " + size.Width + "x" + size.Height);
         }
     }
 
